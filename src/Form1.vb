@@ -49,7 +49,8 @@ Public Class Form1
         Dim response_from_urlpart As Integer = response_from_url.IndexOf(Chr(34) & "url" & Chr(34))
 
         response_from_url = Microsoft.VisualBasic.Right(response_from_url, (response_from_url.Length - response_from_urlpart))
-        response_from_urlpart = response_from_url.IndexOf(Chr(34))
+        ' The value's opening quote is the first one after the 5 characters of the key "url".
+        response_from_urlpart = response_from_url.IndexOf(Chr(34), 5)
 
         response_from_url = Microsoft.VisualBasic.Right(response_from_url, response_from_url.Length - response_from_urlpart - 1)
 
