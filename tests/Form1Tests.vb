@@ -22,7 +22,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub LoadAppendsEachLineOfTheChosenFile()
-        Dim file As String = TempFile("links.txt", "http://bit.ly/one" & vbLf & "http://bit.ly/two")
+        Dim file As String = Path.Combine(TempFolder(), "links.txt")
+        IO.File.WriteAllText(file, "http://bit.ly/one" & vbLf & "http://bit.ly/two")
         Using form As Urlunshortener.Form1 = Open()
             Answer(Sub(dialog) Choose(dialog, file))
             Press(form, "btnload")
@@ -32,9 +33,9 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub CancelledLoadReadsResultTxtInTheCurrentFolder()
-        Dim folder As String = Path.GetDirectoryName(TempFile("result.txt", "http://bit.ly/result"))
         Dim before As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = folder
+        Environment.CurrentDirectory = TempFolder()
+        IO.File.WriteAllText("result.txt", "http://bit.ly/result")
         Try
             Using form As Urlunshortener.Form1 = Open()
                 Answer(Sub(dialog) dialog.CancelButton.PerformClick())
@@ -78,25 +79,13 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub SaveWritesTheResolvedColumnAsText()
-        Dim file As String = Path.Combine(Path.GetDirectoryName(TempFile("x", "")), "saved.txt")
-        Using form As Urlunshortener.Form1 = Open()
-            Fill(form)
-            Answer(Sub(dialog) Choose(dialog, file))
-            Press(form, "btnsave")
-            Assert.Equal({"http://example.org/landing", "http://example.org/a;b"}, IO.File.ReadAllLines(file).Take(2))
-        End Using
+        Assert.Equal({"http://example.org/landing", "http://example.org/a;b"}, SaveGrid("btnsave", "saved.txt").Take(2))
     End Sub
 
     <Fact>
     Public Sub SaveAsCsvWritesTheHeaderAndStripsTheDelimiter()
-        Dim file As String = Path.Combine(Path.GetDirectoryName(TempFile("x", "")), "saved.csv")
-        Using form As Urlunshortener.Form1 = Open()
-            Fill(form)
-            Answer(Sub(dialog) Choose(dialog, file))
-            Press(form, "btnsave2")
-            Assert.Equal({"Shortened;Unshortened", "http://bit.ly/example;http://example.org/landing", "http://bit.ly/semi;http://example.org/ab"},
-                         IO.File.ReadAllLines(file).Take(3))
-        End Using
+        Assert.Equal({"Shortened;Unshortened", "http://bit.ly/example;http://example.org/landing", "http://bit.ly/semi;http://example.org/ab"},
+                     SaveGrid("btnsave2", "saved.csv").Take(3))
     End Sub
 
     <Fact>
@@ -151,10 +140,19 @@ Public Class Form1Tests
         grid.Rows.Add("http://bit.ly/semi", "http://example.org/a;b")
     End Sub
 
-    Private Function TempFile(ByVal name As String, ByVal text As String) As String
-        Dim file As String = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName, name)
-        IO.File.WriteAllText(file, text)
-        Return file
+    ' Fills the grid, presses the save button and chooses a new file in the dialog; returns its lines.
+    Private Function SaveGrid(ByVal button As String, ByVal name As String) As String()
+        Dim file As String = Path.Combine(TempFolder(), name)
+        Using form As Urlunshortener.Form1 = Open()
+            Fill(form)
+            Answer(Sub(dialog) Choose(dialog, file))
+            Press(form, button)
+        End Using
+        Return IO.File.ReadAllLines(file)
+    End Function
+
+    Private Function TempFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
     Private Function Find(Of T As Control)(ByVal form As Form, ByVal name As String) As T
