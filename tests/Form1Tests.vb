@@ -10,11 +10,10 @@ Public Class Form1Tests
         Dim start As New Threading.Thread(Sub() GetType(Urlunshortener.Form1).Assembly.EntryPoint.Invoke(Nothing, {New String() {}}))
         start.Start()
         Dim window As Form = Nothing
-        Dim until As Date = Date.Now.AddSeconds(10)
-        Do While window Is Nothing AndAlso Date.Now < until
-            Threading.Thread.Sleep(50)
-            window = Application.OpenForms.OfType(Of Urlunshortener.Form1)().FirstOrDefault(Function(f) f.Visible)
-        Loop
+        Pump(10, Function()
+                     window = Application.OpenForms.OfType(Of Urlunshortener.Form1)().FirstOrDefault(Function(f) f.Visible)
+                     Return window IsNot Nothing
+                 End Function)
         Assert.NotNull(window)
         window.Invoke(Sub() window.Close())
         Assert.True(start.Join(10000))
