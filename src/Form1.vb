@@ -22,13 +22,13 @@ Public Class Form1
 
         ' GetResponse follows redirects by default, so ResponseUri is the final address after the
         ' whole redirect chain. Error statuses throw, and searchloop catches them and stores an
-        ' empty result.
+        ' empty result. The response is closed, or it keeps one of the host's few connections.
         Dim httpWebRequest2 As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
         httpWebRequest2.UserAgent = "\Mozilla"
 
-        Dim httpWebResponse2 As HttpWebResponse = DirectCast(httpWebRequest2.GetResponse(), HttpWebResponse)
-
-        Return httpWebResponse2.ResponseUri.ToString()
+        Using httpWebResponse2 As HttpWebResponse = DirectCast(httpWebRequest2.GetResponse(), HttpWebResponse)
+            Return httpWebResponse2.ResponseUri.ToString()
+        End Using
     End Function
 
     ''' <summary>
@@ -44,6 +44,7 @@ Public Class Form1
         Dim myStream As Stream = httpWebResponse2.GetResponseStream()
         Dim readStream As StreamReader = New StreamReader(myStream)
         response_from_url = readStream.ReadToEnd()
+        readStream.Close()
 
 
         Dim response_from_urlpart As Integer = response_from_url.IndexOf(Chr(34) & "url" & Chr(34))
@@ -64,9 +65,9 @@ Public Class Form1
     End Function
 
     Private Sub btnload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnload.Click
-        ' The dialog result is ignored. A cancelled dialog leaves FileName unchanged (initially
-        ' "result.txt"), so only the File.Exists check decides whether a file is read.
-        opnfldlg.ShowDialog()
+        ' A cancelled dialog falls back to "result.txt" (FileName's first value), not to the file
+        ' chosen last time, and the File.Exists check decides whether a file is read.
+        If opnfldlg.ShowDialog() <> DialogResult.OK Then opnfldlg.FileName = "result.txt"
         Dim openfilename As String = opnfldlg.FileName
 
         If File.Exists(openfilename) Then
@@ -251,8 +252,8 @@ Public Class Form1
     Private Sub searchloop()
         Dim finished As Boolean = False
         ' The stop flag is checked only between items, so a request already in progress still
-        ' finishes and adds its row.
-        While finished = False And closesearchloop = False
+        ' finishes and adds its row. A thread of a stopped run that Go! has replaced ends there too.
+        While finished = False And closesearchloop = False And dectothread Is Threading.Thread.CurrentThread
             Try
                 ' An empty list throws here, and the Catch below absorbs it. The count check then
                 ' ends the loop.

@@ -35,11 +35,14 @@ Public Class Form1Tests
         Dim before As String = Environment.CurrentDirectory
         Environment.CurrentDirectory = TempFolder()
         IO.File.WriteAllText("result.txt", "http://bit.ly/result")
+        IO.File.WriteAllText("chosen.txt", "http://bit.ly/chosen")
         Try
             Using form As Urlunshortener.Form1 = Open()
+                Answer(Sub(dialog) Choose(dialog, Path.GetFullPath("chosen.txt")))
+                Press(form, "btnload")
                 Answer(Sub(dialog) dialog.CancelButton.PerformClick())
                 Press(form, "btnload")
-                Assert.Equal({"http://bit.ly/result"}, Find(Of RichTextBox)(form, "txttoshorten").Lines)
+                Assert.Equal({"http://bit.ly/chosen", "http://bit.ly/result"}, Find(Of RichTextBox)(form, "txttoshorten").Lines)
             End Using
         Finally
             Environment.CurrentDirectory = before
@@ -51,7 +54,9 @@ Public Class Form1Tests
         Using form As Urlunshortener.Form1 = Open("http://tinyurl.com/chain http://bit.ly/example",
                                                   "http://bit.ly/example http://example.org/landing",
                                                   "http://y.vu/abc http://example.com/from-y-vu")
-            Find(Of RichTextBox)(form, "txttoshorten").Text = "http://tinyurl.com/chain" & vbLf & "http://y.vu/abc" & vbLf & "http://nope.example/x"
+            ' Three lines end on one host, more than its two connections.
+            Find(Of RichTextBox)(form, "txttoshorten").Text = "http://tinyurl.com/chain" & vbLf & "http://bit.ly/example" & vbLf & "http://bit.ly/example" & vbLf &
+                                                              "http://y.vu/abc" & vbLf & "http://nope.example/x"
             Dim go As Button = Find(Of Button)(form, "btnunshorten")
             go.PerformClick()
             Assert.Equal("Stop!", go.Text)
@@ -60,8 +65,35 @@ Public Class Form1Tests
             Dim grid As DataGridView = Find(Of DataGridView)(form, "DataGridView1")
             Assert.Equal("Go!", go.Text)
             Assert.Equal({"http://tinyurl.com/chain", "http://example.org/landing"}, Cells(grid, 0))
-            Assert.Equal({"http://y.vu/abc", "http://example.com/from-y-vu"}, Cells(grid, 1))
-            Assert.Equal({"http://nope.example/x", ""}, Cells(grid, 2))
+            Assert.Equal({"http://bit.ly/example", "http://example.org/landing"}, Cells(grid, 2))
+            Assert.Equal({"http://y.vu/abc", "http://example.com/from-y-vu"}, Cells(grid, 3))
+            Assert.Equal({"http://nope.example/x", ""}, Cells(grid, 4))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GoAfterStopLeavesTheNewListToTheNewRun()
+        ' The test answers the addresses on this listener itself, when it chooses.
+        Dim held As New Sockets.TcpListener(IPAddress.Loopback, 0)
+        held.Start()
+        Dim host As String = "http://127.0.0.1:" & CType(held.LocalEndpoint, IPEndPoint).Port
+        Using form As Urlunshortener.Form1 = Open("http://bit.ly/example http://example.org/landing")
+            Dim box As RichTextBox = Find(Of RichTextBox)(form, "txttoshorten")
+            Dim go As Button = Find(Of Button)(form, "btnunshorten")
+            box.Text = host & "/first"
+            go.PerformClick()
+            Dim first As Sockets.TcpClient = Accept(held)
+            go.PerformClick()
+            box.Text = host & "/second" & vbLf & "http://bit.ly/example"
+            go.PerformClick()
+            Dim second As Sockets.TcpClient = Accept(held)
+            ' The stopped run's request ends while the new run still waits on its first line.
+            Reply(first)
+            Pump(1)
+            Reply(second)
+            Pump(10, Function() go.Text = "Go!")
+            Dim grid As DataGridView = Find(Of DataGridView)(form, "DataGridView1")
+            Assert.Equal({host & "/first", host & "/second", "http://bit.ly/example"}, Enumerable.Range(0, 3).Select(Function(row) grid.Rows(row).Cells(0).Value))
         End Using
     End Sub
 
@@ -149,6 +181,21 @@ Public Class Form1Tests
         End Using
         Return IO.File.ReadAllLines(file)
     End Function
+
+    Private Function Accept(ByVal listener As Sockets.TcpListener) As Sockets.TcpClient
+        Pump(10, Function() listener.Pending())
+        Return listener.AcceptTcpClient()
+    End Function
+
+    ' Reads the request and answers it with an empty page.
+    Private Sub Reply(ByVal client As Sockets.TcpClient)
+        Dim reader As New StreamReader(client.GetStream())
+        Do While reader.ReadLine() <> String.Empty
+        Loop
+        Dim answer As Byte() = Text.Encoding.ASCII.GetBytes("HTTP/1.0 200 OK" & vbCrLf & "Content-Length: 0" & vbCrLf & vbCrLf)
+        client.GetStream().Write(answer, 0, answer.Length)
+        client.Close()
+    End Sub
 
     Private Function TempFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
