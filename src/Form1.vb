@@ -7,7 +7,7 @@ Public Class Form1
     ''' Must keep the same parameter list as fillgrid, because fillgrid wraps itself in this
     ''' delegate to run on the UI thread.
     ''' </summary>
-    Public Delegate Sub y(ByVal url As String, ByVal shorturl As String)
+    Public Delegate Sub fillgriddelegate(ByVal url As String, ByVal unshortenedurl As String)
 
     Dim listtodo As New ArrayList
     Dim dectothread As Threading.Thread
@@ -197,17 +197,16 @@ Public Class Form1
         DataGridView1.Rows.Clear()
     End Sub
 
-    Private Sub fillgrid(ByVal url As String, ByVal Shorturl As String)
+    Private Sub fillgrid(ByVal url As String, ByVal unshortenedurl As String)
 
         ' searchloop calls this from the worker thread. Invoke runs the add on the UI thread and
         ' waits, so rows appear in processing order.
         If DataGridView1.InvokeRequired Then
-            Dim g As New y(AddressOf fillgrid)
-            Me.Invoke(g, New Object() {url, Shorturl})
+            Me.Invoke(New fillgriddelegate(AddressOf fillgrid), New Object() {url, unshortenedurl})
         Else
             Dim n As Integer = DataGridView1.Rows.Add()
             DataGridView1.Rows(n).Cells(0).Value = url
-            DataGridView1.Rows(n).Cells(1).Value = Shorturl
+            DataGridView1.Rows(n).Cells(1).Value = unshortenedurl
         End If
 
 
