@@ -10,7 +10,7 @@ Public Class Form1
     Public Delegate Sub fillgriddelegate(ByVal url As String, ByVal unshortenedurl As String)
 
     Dim listtodo As New ArrayList
-    Dim dectothread As Threading.Thread
+    Dim searchthread As Threading.Thread
     Dim closesearchloop As Boolean
 
     ''' <summary>
@@ -235,10 +235,10 @@ Public Class Form1
             ' The flag must be reset before the thread starts, or the loop would exit at once.
             closesearchloop = False
             btnunshorten.Text = "Stop!"
-            dectothread = New Threading.Thread(AddressOf searchloop)
+            searchthread = New Threading.Thread(AddressOf searchloop)
             ' A background thread does not keep the process alive after the form closes.
-            dectothread.IsBackground = True
-            dectothread.Start()
+            searchthread.IsBackground = True
+            searchthread.Start()
             Timer1.Start()
 
         Else
@@ -252,7 +252,7 @@ Public Class Form1
         Dim finished As Boolean = False
         ' The stop flag is checked only between items, so a request already in progress still
         ' finishes and adds its row. A thread of a stopped run that Go! has replaced ends there too.
-        While finished = False And closesearchloop = False And dectothread Is Threading.Thread.CurrentThread
+        While finished = False And closesearchloop = False And searchthread Is Threading.Thread.CurrentThread
             Try
                 ' An empty list throws here, and the Catch below absorbs it. The count check then
                 ' ends the loop.
@@ -298,7 +298,7 @@ Public Class Form1
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        If dectothread.IsAlive = False Then
+        If searchthread.IsAlive = False Then
             Timer1.Stop()
             btnunshorten.Text = "Go!"
         End If
