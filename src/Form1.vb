@@ -23,11 +23,11 @@ Public Class Form1
         ' GetResponse follows redirects by default, so ResponseUri is the final address after the
         ' whole redirect chain. Error statuses throw, and searchloop catches them and stores an
         ' empty result. The response is closed, or it keeps one of the host's few connections.
-        Dim httpWebRequest2 As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
-        httpWebRequest2.UserAgent = "\Mozilla"
+        Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
+        request.UserAgent = "\Mozilla"
 
-        Using httpWebResponse2 As HttpWebResponse = DirectCast(httpWebRequest2.GetResponse(), HttpWebResponse)
-            Return httpWebResponse2.ResponseUri.ToString()
+        Using response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
+            Return response.ResponseUri.ToString()
         End Using
     End Function
 
@@ -37,11 +37,11 @@ Public Class Form1
     ''' </summary>
     Public Function adfly(ByVal url As String) As String
         Dim response_from_url As String
-        Dim httpWebRequest2 As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
+        Dim request As HttpWebRequest = DirectCast(WebRequest.Create(url), HttpWebRequest)
 
-        Dim httpWebResponse2 As HttpWebResponse = DirectCast(httpWebRequest2.GetResponse(), HttpWebResponse)
+        Dim response As HttpWebResponse = DirectCast(request.GetResponse(), HttpWebResponse)
 
-        Dim myStream As Stream = httpWebResponse2.GetResponseStream()
+        Dim myStream As Stream = response.GetResponseStream()
         Dim readStream As StreamReader = New StreamReader(myStream)
         response_from_url = readStream.ReadToEnd()
         readStream.Close()
@@ -315,9 +315,9 @@ Public Class Form1
 
         Try
             Dim tofetch As String = "http://www.splinterware.com/cgi-bin/count_all_links.cgi?URL=http://update.example/upload.php"
-            Dim webRequest As HttpWebRequest = DirectCast(WebRequest.Create(tofetch), HttpWebRequest)
-            Dim webResponse As WebResponse = webRequest.GetResponse()
-            Dim strmReceiveStream As Stream = webResponse.GetResponseStream()
+            Dim request As HttpWebRequest = DirectCast(WebRequest.Create(tofetch), HttpWebRequest)
+            Dim response As WebResponse = request.GetResponse()
+            Dim strmReceiveStream As Stream = response.GetResponseStream()
             Dim receivestream As New StreamReader(strmReceiveStream)
             Dim content As String = receivestream.ReadToEnd()
             Dim serverversion As Integer
