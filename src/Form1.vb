@@ -219,7 +219,6 @@ Public Class Form1
         ' The button caption is the run state, and "Go!" means idle. Any caption change must keep
         ' these strings in step.
         If btnunshorten.Text = "Go!" Then
-            Dim rowtodo As Integer = 0
             If txttoshorten.Text = String.Empty Then
                 MsgBox("You forgot to load url's in the url textform")
                 Exit Sub
@@ -228,7 +227,7 @@ Public Class Form1
             ' Every line is queued, blank ones included. Entries left over from a stopped run stay
             ' in listtodo ahead of the new ones.
             For i As Integer = 0 To txttoshorten.Lines.Length - 1 'loop to all the lines of the list
-                listtodo.Add(txttoshorten.Lines(i).ToString())
+                listtodo.Add(txttoshorten.Lines(i))
             Next i
 
 
@@ -262,16 +261,16 @@ Public Class Form1
                 If url.IndexOf("y.vu") <> -1 Then
 
 
-                    Dim result_ As String = String.Empty
+                    Dim result As String = String.Empty
                     Try
-                        result_ = adfly(url)
+                        result = adfly(url)
                     Catch ex As Exception
 
                     End Try
 
                     ' A failed lookup still adds a row with an empty result, so every input line
                     ' gets a row.
-                    fillgrid(url, result_)
+                    fillgrid(url, result)
 
                 Else
 
